@@ -93,6 +93,17 @@ Namespace DataSubmissionService
         End Sub
     End Class
     
+    <System.CodeDom.Compiler.GeneratedCodeAttribute("System.ServiceModel", "4.0.0.0"),  _
+     System.ServiceModel.ServiceContractAttribute(ConfigurationName:="DataSubmissionService.IDataSubmissionService")>  _
+    Public Interface IDataSubmissionService
+        
+        <System.ServiceModel.OperationContractAttribute(Action:="http://tempuri.org/IDataSubmissionService/CheckVersion", ReplyAction:="http://tempuri.org/IDataSubmissionService/CheckVersionResponse")>  _
+        Function CheckVersion(ByVal AppVersion As String) As String
+        
+        <System.ServiceModel.OperationContractAttribute(Action:="http://tempuri.org/IDataSubmissionService/SubmitData", ReplyAction:="http://tempuri.org/IDataSubmissionService/SubmitDataResponse")>  _
+        Function SubmitData(ByVal request As ExcelAddIn2007.DataSubmissionService.SubmitFile) As ExcelAddIn2007.DataSubmissionService.SubmitFileResult
+    End Interface
+    
     <System.Diagnostics.DebuggerStepThroughAttribute(),  _
      System.CodeDom.Compiler.GeneratedCodeAttribute("System.ServiceModel", "4.0.0.0")>  _
     Partial Public Class DataSubmissionServiceClient

@@ -1,0 +1,4 @@
+Public Enum ValidationMode
+    Validate
+    Submit
+End Enum
