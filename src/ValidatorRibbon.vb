@@ -151,12 +151,12 @@ Public Class ValidatorRibbon
             Dim startCol As String = validationTemplate.Structure.StartColumn
             Dim endCol As String = validationTemplate.Structure.EndColumn
             Dim endRow As Integer
-            ' "*" means read to the row count of the used range. Any other value must convert to
+            ' "*" means read to the last row of the used range. Any other value must convert to
             ' an Integer or the conversion throws into the catch below.
             If validationTemplate.Structure.RowEnd = "*" Then
                 'Get end of excel row
                 Dim xlRange As Microsoft.Office.Interop.Excel.Range = wsTPL.UsedRange
-                endRow = xlRange.Rows.Count 'iRow is last Row.
+                endRow = xlRange.Row + xlRange.Rows.Count - 1 'iRow is last Row.
             Else
                 endRow = CType(validationTemplate.Structure.RowEnd, Integer)
             End If
