@@ -282,6 +282,7 @@ Public Class ValidatorRibbon
                     wsResult.Range("C" & currRow).Value = ConfigLoader.GetConfigurationValue("MSG_NO_KEYIN_DATA", "ไม่พบข้อมูลในตาราง")
                     currRow += 1
                 End If
+                validateDoPostValidation = False 'Fail validation
             Else
                 wsResult.Range("B3").Value = ConfigLoader.GetConfigurationValue("MSG_PASS_BASIC_VLD", "ผ่านการตรวจสอบเบื้องต้น")
                 validateDoPostValidation = True 'Pass all validation

@@ -67,7 +67,8 @@ Friend Module AddInHost
                                            CType(Find(form, "dtpPeriod"), DateTimePicker).Value = Period
                                            Find(form, "txbUserName").Text = user
                                            Find(form, "txbPassword").Text = "secret"
-                                           CType(Find(form, "btnOK"), Windows.Forms.Button).PerformClick()
+                                           ' Clicked after this tick returns, so that a message box it opens is answered too.
+                                           form.BeginInvoke(New Action(AddressOf CType(Find(form, "btnOK"), Windows.Forms.Button).PerformClick))
                                        End If
                                    Next
                                End Sub
