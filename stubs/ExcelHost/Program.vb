@@ -32,19 +32,16 @@ Module Program
             ribbon.PerformLoad()
             For Each tab As RibbonTab In ribbon.Tabs
                 For Each group As RibbonGroup In tab.Groups
-                    Dim box As New GroupBox With {.Text = tab.Label & ": " & group.Label, .AutoSize = True}
-                    Dim buttons As New FlowLayoutPanel With {.Dock = DockStyle.Fill, .AutoSize = True}
-                    box.Controls.Add(buttons)
+                    ribbonBar.Controls.Add(New Label With {.Text = tab.Label & vbNewLine & group.Label, .AutoSize = True})
                     For Each button As RibbonButton In group.Items.OfType(Of RibbonButton)()
                         Dim ribbonButton As RibbonButton = button
-                        Dim control As New Button With {.Text = button.Label, .Image = If(button.ShowImage, button.Image, Nothing), .TextImageRelation = TextImageRelation.ImageAboveText, .Size = New System.Drawing.Size(150, 60)}
+                        Dim control As New Button With {.Text = button.Label, .Image = If(button.ShowImage, button.Image, Nothing), .TextImageRelation = TextImageRelation.ImageAboveText, .Size = New System.Drawing.Size(160, 80)}
                         AddHandler control.Click, Sub()
                                                       ribbonButton.PerformClick()
                                                       ShowSheet()
                                                   End Sub
-                        buttons.Controls.Add(control)
+                        ribbonBar.Controls.Add(control)
                     Next
-                    ribbonBar.Controls.Add(box)
                 Next
             Next
         Next
