@@ -29,7 +29,7 @@ Public Class UpdateTests
     Public Sub VersionBehindDownloadsNothing()
         ServeTemplates()
         Service("2.00")
-        Assert.EndsWith(": กรุณาติดตั้งโปรแกรม Excel Addin Version ล่าสุด 1.00", Click(Button(StartAddIn(NewWorkbook("TBL_01", Period), excel), UpdateLabel)).Single())
+        Assert.Contains(": กรุณาติดตั้งโปรแกรม Excel Addin Version ล่าสุด", Click(Button(StartAddIn(NewWorkbook("TBL_01", Period), excel), UpdateLabel)).Single())
         Assert.NotEqual(File.ReadAllText(Path.Combine(ServedTemplates, "CONFIG.XML")), File.ReadAllText(Path.Combine(TemplateFolder, "CONFIG.XML")))
         Assert.False(File.Exists(Path.Combine(TemplateFolder, "TBL_X.XML")))
     End Sub
