@@ -61,9 +61,7 @@ Public Class Validator
     Public Sub ValidateRow(ByVal row As Integer, ByVal values() As String)
         Dim items As List(Of StructureItem) = Template.Structure.Items
         For i As Integer = 0 To items.Count - 1
-            Dim value As String = Nothing
-            If values IsNot Nothing AndAlso i < values.Length Then value = values(i)
-            CheckRules(row, items(i).Column, value, items(i).Name, items(i).ValidationRules)
+            CheckRules(row, items(i).Column, values(i), items(i).Name, items(i).ValidationRules)
         Next
     End Sub
 
@@ -77,7 +75,7 @@ Public Class Validator
     ''' </summary>
     Public Sub ValidateCell(ByVal row As Integer, ByVal column As String, ByVal value As String, ByVal name As String)
         Dim key As String = column & row
-        If formulaValues Is Nothing OrElse Not formulaValues.ContainsKey(key) Then Exit Sub
+        If Not formulaValues.ContainsKey(key) Then Exit Sub
         Dim expected As String = CStr(formulaValues(key))
         Dim a, b As Double
         Dim same As Boolean
@@ -91,7 +89,6 @@ Public Class Validator
 
     ' Rule names missing from the rules file are ignored.
     Private Sub CheckRules(ByVal row As Integer, ByVal column As String, ByVal value As String, ByVal itemName As String, ByVal ruleNames As List(Of String))
-        If ruleNames Is Nothing Then Exit Sub
         For Each ruleName As String In ruleNames
             If Not ruleSet.ContainsKey(ruleName) Then Continue For
             Dim rule As XElement = ruleSet(ruleName)

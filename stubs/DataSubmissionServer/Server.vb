@@ -66,10 +66,11 @@ Public Class Server
     Public Function SubmitData(ByVal request As SubmitFile) As SubmitFileResult Implements IDataSubmissionService.SubmitData
         Dim referenceNumber As String = DateTime.Now.ToString("yyyyMMddHHmmssfff")
         Dim saved As String = Path.Combine(UploadFolder, referenceNumber & "_" & Path.GetFileName(request.FileName))
+        Dim size As Long
         Using target As FileStream = File.Create(saved)
             request.FileContentStream.CopyTo(target)
+            size = target.Length
         End Using
-        Dim size As Long = New FileInfo(saved).Length
         If size <> request.FileSize Then
             File.Delete(saved)
             Throw New InvalidDataException("Received " & size & " bytes, expected " & request.FileSize)

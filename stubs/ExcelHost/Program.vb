@@ -34,10 +34,9 @@ Module Program
                 For Each group As RibbonGroup In tab.Groups
                     ribbonBar.Controls.Add(New Label With {.Text = tab.Label & vbNewLine & group.Label, .AutoSize = True})
                     For Each button As RibbonButton In group.Items.OfType(Of RibbonButton)()
-                        Dim ribbonButton As RibbonButton = button
                         Dim control As New Button With {.Text = button.Label, .Image = If(button.ShowImage, button.Image, Nothing), .TextImageRelation = TextImageRelation.ImageAboveText, .Size = New System.Drawing.Size(160, 80)}
                         AddHandler control.Click, Sub()
-                                                      ribbonButton.PerformClick()
+                                                      button.PerformClick()
                                                       ShowSheet()
                                                   End Sub
                         ribbonBar.Controls.Add(control)

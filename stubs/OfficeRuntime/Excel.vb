@@ -39,13 +39,13 @@ Namespace Microsoft.Office.Interop.Excel
     Public Class Workbook
         Private ReadOnly owner As Workbooks
         Friend ReadOnly Book As XLWorkbook
-        Friend ActiveName As String
+        Friend Active As IXLWorksheet
 
         Friend Sub New(ByVal owner As Workbooks, ByVal book As XLWorkbook, ByVal fullName As String)
             Me.owner = owner
             Me.Book = book
             Me.FullName = fullName
-            ActiveName = If(book.Worksheets.FirstOrDefault(Function(s) s.TabActive), book.Worksheet(1)).Name
+            Active = If(book.Worksheets.FirstOrDefault(Function(s) s.TabActive), book.Worksheet(1))
             Saved = True
         End Sub
 
@@ -55,7 +55,7 @@ Namespace Microsoft.Office.Interop.Excel
 
         Public ReadOnly Property ActiveSheet As Worksheet
             Get
-                Return New Worksheet(Me, Book.Worksheet(ActiveName))
+                Return New Worksheet(Me, Active)
             End Get
         End Property
 
@@ -116,7 +116,6 @@ Namespace Microsoft.Office.Interop.Excel
                 Return Sheet.Name
             End Get
             Set(ByVal value As String)
-                If wb.ActiveName = Sheet.Name Then wb.ActiveName = value
                 Sheet.Name = value
                 wb.Saved = False
             End Set
@@ -146,19 +145,17 @@ Namespace Microsoft.Office.Interop.Excel
         End Function
 
         Public Sub Activate()
-            wb.ActiveName = Sheet.Name
+            wb.Active = Sheet
         End Sub
     End Class
 
     Public Class Range
         Private ReadOnly wb As Workbook
         Private ReadOnly cells As IXLRange
-        Private ReadOnly counts As String
 
-        Friend Sub New(ByVal wb As Workbook, ByVal cells As IXLRange, Optional ByVal counts As String = Nothing)
+        Friend Sub New(ByVal wb As Workbook, ByVal cells As IXLRange)
             Me.wb = wb
             Me.cells = cells
-            Me.counts = counts
         End Sub
 
         ''' <summary>The first cell's value; setting it sets every cell of the range.</summary>
@@ -186,13 +183,13 @@ Namespace Microsoft.Office.Interop.Excel
 
         Public ReadOnly Property Rows As Range
             Get
-                Return New Range(wb, cells, "Rows")
+                Return New Range(wb, cells.Column(1).AsRange())
             End Get
         End Property
 
         Public ReadOnly Property Columns As Range
             Get
-                Return New Range(wb, cells, "Columns")
+                Return New Range(wb, cells.Row(1).AsRange())
             End Get
         End Property
 
@@ -202,11 +199,9 @@ Namespace Microsoft.Office.Interop.Excel
             End Get
         End Property
 
-        ''' <summary>Rows.Count, Columns.Count, or else the number of cells.</summary>
+        ''' <summary>The number of cells: of Rows, one a row; of Columns, one a column.</summary>
         Public ReadOnly Property Count As Integer
             Get
-                If counts = "Rows" Then Return cells.RowCount()
-                If counts = "Columns" Then Return cells.ColumnCount()
                 Return cells.RowCount() * cells.ColumnCount()
             End Get
         End Property
