@@ -293,6 +293,7 @@ Public Class ValidatorRibbon
 
         Catch ex As Exception
             MsgBox(ex.Message, MsgBoxStyle.Critical)
+            validateDoPostValidation = False 'Fail validation
         End Try
 
         Return validateDoPostValidation
@@ -344,6 +345,7 @@ Public Class ValidatorRibbon
                 Dim msg As String = ConfigLoader.GetConfigurationValue("APP_VRSN_NOT_UPDATE", "กรุณาติดตั้งโปรแกรม Excel Addin Version ล่าสุด " & ConfigurationManager.AppSettings("ExcelAddinVersion").Trim())
                 MsgBox(msg, MsgBoxStyle.Information)
             End If
+            webClient.Close()
 
         Catch ex As Exception
             MsgBox(ex.Message, MsgBoxStyle.Critical)
@@ -473,6 +475,7 @@ Public Class ValidatorRibbon
                 Globals.ThisAddIn.Application.Cursor = Microsoft.Office.Interop.Excel.XlMousePointer.xlDefault
             End Try
         End If
+        webClient.Close()
 
 
 
@@ -567,6 +570,7 @@ Public Class ValidatorRibbon
                 End Using
                 stream.Close()
             End Using
+            webClient.Close()
 
             Dim strMsg As String = ConfigLoader.GetConfigurationValue("MSG_SUBMIT_SUCCESS", "ส่งข้อมูลสำเร็จ ") & vbNewLine
             strMsg &= ConfigLoader.GetConfigurationValue("MSG_SUBMIT_SUCCESS_FILE", "ไฟล์: ") & filePath & vbNewLine

@@ -39,6 +39,13 @@ Public Class SubmitTests
         Assert.EndsWith(": ไม่สามารถส่งข้อมูลที่ไม่ผ่านการตรวจสอบความถูกต้องเบื้องต้นได้", Click(Button(StartAddIn(NewWorkbook("TBL_01", Period, {"หุ้น A", "abc"}), excel), SubmitLabel)).Single())
         Assert.Equal(before, Uploads())
 
+        ' Two formula rules for the same cell make Validate throw after the rows were read.
+        ribbon = StartAddIn(GoodWorkbook(), excel)
+        Dim template = Path.Combine(TemplateFolder, "TBL_01_V1.XML")
+        File.WriteAllText(template, File.ReadAllText(template).Replace("</STRUCTURE>", "<CELL COLUMN=""B"" ROW=""9"" FORMULA=""1""/><CELL COLUMN=""B"" ROW=""9"" FORMULA=""1""/></STRUCTURE>"))
+        Assert.EndsWith(": ไม่สามารถส่งข้อมูลที่ไม่ผ่านการตรวจสอบความถูกต้องเบื้องต้นได้", Click(Button(ribbon, SubmitLabel)).Last())
+        Assert.Equal(before, Uploads())
+
         Service("2.00")
         Assert.EndsWith(": กรุณาติดตั้งโปรแกรม Excel Addin Version ล่าสุด 2.00", Click(Button(StartAddIn(GoodWorkbook(), excel), SubmitLabel)).Single())
         Assert.Equal(before, Uploads())
