@@ -38,9 +38,9 @@ Public Class SelectTemplateForm
             ' Clears the designer's placeholder text item so that the list holds only TemplateItem
             ' objects.
             Me.cboTemplateList.Items.Clear()
-            Dim tempTemp = TemplateLoader.GetTemplate
-            If tempTemp IsNot Nothing AndAlso tempTemp.Count > 0 Then
-                For Each element In tempTemp
+            Dim templates = TemplateLoader.GetTemplate
+            If templates IsNot Nothing AndAlso templates.Count > 0 Then
+                For Each element In templates
                     ' Casting a missing XML attribute gives Nothing, so absent attributes become
                     ' Nothing properties rather than errors.
                     Dim t As New TemplateItem(CStr(element.Attribute("NAME")), CStr(element.Attribute("SHEET_NAME")), CStr(element.Attribute("FILE_NAME")), CStr(element.Attribute("DS_CODE")))

@@ -444,7 +444,7 @@ Public Class ValidatorRibbon
                         Dim Password As String = frmSelectTemplate.txbPassword.Text
 
                         ' Only the encrypted password is passed on to SubmitFile.
-                        Dim TmpPass As String = New EncryptDecrypt.CryptorEngine().Encrypt(Password, True)
+                        Dim encryptedPassword As String = New EncryptDecrypt.CryptorEngine().Encrypt(Password, True)
 
                         ' Validate also writes and activates the result sheet. The Save that
                         ' follows therefore stores that sheet in the file that is sent.
@@ -455,7 +455,7 @@ Public Class ValidatorRibbon
                             If IsDummySubmit() = True Then
                                 DummySubmit(TemplateName, msrPeriod, filePath)
                             Else
-                                SubmitFile(TemplateName, dsCode, msrPeriod, filePath, UserName, TmpPass)
+                                SubmitFile(TemplateName, dsCode, msrPeriod, filePath, UserName, encryptedPassword)
                             End If
 
 
